@@ -577,13 +577,13 @@ Public Class frmMain
             tmrLoop.Enabled = False
             ')カレントディレクトリ変更
             Directory.SetCurrentDirectory(AppDomain.CurrentDomain.BaseDirectory)
-            If File.Exists("Dat\SeePasswd.txt") Then
+            If File.Exists("Dat/SeePasswd.txt") Then
                 'StreamReaderオブジェクトを作成する
                 Dim sr As System.IO.StreamReader = Nothing
                 Try
 
                     sr = New System.IO.StreamReader( _
-                        "Dat\SeePasswd.txt", _
+                        "Dat/SeePasswd.txt", _
                         System.Text.Encoding.GetEncoding("Shift-JIS"))
 
                     '読み込みデータ
@@ -606,7 +606,7 @@ Public Class frmMain
                     End If
                     If sr IsNot Nothing Then sr.Close()
                     sr = Nothing
-                    File.Delete("Dat\SeePasswd.txt")
+                    File.Delete("Dat/SeePasswd.txt")
                 Catch ex As Exception
                 Finally
                     If sr IsNot Nothing Then sr.Close()
