@@ -192,7 +192,9 @@ Public Class clsOleDb
             ' After the first change this block is skipped.
             If wkpr = PROGPASS1 & PROGPASS2 Then
                 ' The last argument opens in Share Exclusive mode, which Jet requires before it
-                ' will accept ALTER DATABASE PASSWORD.
+                ' will accept ALTER DATABASE PASSWORD. An open connection is closed first, or
+                ' Connect would keep it as it is.
+                Me.Disconnect()
                 Me.Connect(_prv, _dsn, _dbn, _uid, _pas, _cst, _tot, True)
                 Dim rng As RandomNumberGenerator = RandomNumberGenerator.Create()
                 Dim rndbuf(3) As Byte
@@ -428,10 +430,11 @@ Public Class clsOleDb
             ElseIf New DateTime().GetType.ToString.Equals(t) Then
                 typ = DBCTY.DTM
                 Try
-                    ' A DateTime at exactly midnight is written as a date only.
+                    ' A DateTime at exactly midnight is written as a date only, and one on the first
+                    ' day of year one (a time alone) as a time only.
                     If "00:00:00".Equals(CType(v, DateTime).ToString("HH:mm:ss")) Then
                         typ = DBCTY.DTE
-                    ElseIf "0000/00/00".Equals(CType(v, DateTime).ToString("yyyy/MM/dd")) Then
+                    ElseIf "0001/01/01".Equals(CType(v, DateTime).ToString("yyyy/MM/dd")) Then
                         typ = DBCTY.TIM
                     End If
                 Catch ex As Exception

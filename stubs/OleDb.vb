@@ -10,6 +10,7 @@ Namespace Global.System.Data.OleDb
 
     Public Class OleDbConnection
         Private _sql As SqliteConnection
+        Private _exclusive As Boolean
 
         Public Property ConnectionString As String = ""
 
@@ -36,6 +37,9 @@ Namespace Global.System.Data.OleDb
             If Not IO.File.Exists(file) Then Throw New FileNotFoundException("Could not find file '" & file & "'.", file)
             Dim passwd As Object = ""
             csb.TryGetValue("Jet OLEDB:Database Password", passwd)
+            Dim mode As Object = ""
+            csb.TryGetValue("Mode", mode)
+            _exclusive = String.Equals(CStr(mode), "Share Exclusive", StringComparison.OrdinalIgnoreCase)
             _sql = New SqliteConnection(New SqliteConnectionStringBuilder With {.DataSource = file}.ConnectionString)
             _sql.Open()
             If Not CStr(passwd).Equals(KeptPasswd()) Then
@@ -64,9 +68,11 @@ Namespace Global.System.Data.OleDb
         End Function
 
         ''' <summary>
-        ''' ALTER DATABASE PASSWORD [newPasswd] [oldPasswd]: fails unless oldPasswd is the current one.
+        ''' ALTER DATABASE PASSWORD [newPasswd] [oldPasswd]: fails unless the connection was opened with
+        ''' "Mode=Share Exclusive" and oldPasswd is the current one.
         ''' </summary>
         Friend Sub AlterPasswd(ByVal newPasswd As String, ByVal oldPasswd As String)
+            If Not _exclusive Then Throw New Exception("The database password cannot be changed on a database opened shared.")
             If Not oldPasswd.Equals(KeptPasswd()) Then Throw New Exception("Not a valid password.")
             Using cmd As New SqliteCommand("UPDATE MSysDbPasswd SET Passwd = @passwd", _sql)
                 cmd.Parameters.AddWithValue("@passwd", newPasswd)

@@ -86,6 +86,7 @@ Public Class RuleTests
     Public Sub ChangeDbPasswd_ReplacesOnlyTheFactoryPasswordWhichConnectThenRefuses()
         Dim obj As clsOleDb = Db()
         Dim factory As String = clsEnv.Fields.p2
+        obj.Connect()
         obj.ChangeDbPasswd()
         Dim changed As String = clsEnv.Fields.p2
         Assert.StartsWith("***", changed)
