@@ -33,7 +33,7 @@ Public Class clsOleDb
     Private Const PROGPASS4 As String = "PROGPASS4_PLACEHOLDER"
     Private Const PROGPASS5 As String = "PROGPASS5_PLACEHOLDER"
 
-    Private _dbTgt As Integer = 9
+    Private _dbTgt As Integer = DBTGT.ETC
     Private _prv As String = ""
     Private _dsn As String = ""
     Private _dbn As String = ""
@@ -425,9 +425,9 @@ Public Class clsOleDb
         Dim typ As DBCTY = DBCTY.NUM
 
         Try
-            If New [String](ControlChars.NullChar, 1).GetType.ToString.Equals(t) Then
+            If GetType(String).ToString.Equals(t) Then
                 typ = DBCTY.STR
-            ElseIf New DateTime().GetType.ToString.Equals(t) Then
+            ElseIf GetType(DateTime).ToString.Equals(t) Then
                 typ = DBCTY.DTM
                 Try
                     ' A DateTime at exactly midnight is written as a date only, and one on the first
