@@ -173,7 +173,7 @@ Public Class frmMain
         myClassNm = myStTrace.GetFrame(0).GetMethod.ReflectedType.FullName
         myMethodNm = myStTrace.GetFrame(0).GetMethod.Name
 
-        Dim myOldFromInit As String = m_FromInit
+        Dim myOldFromInit As Boolean = m_FromInit
         Try
             If myOldFromInit Then
                 m_FromInit = False
@@ -487,7 +487,7 @@ Public Class frmMain
     ''' </summary>
     Private Sub dgvList_CellDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvList.CellDoubleClick
         Try
-            If e.ColumnIndex = 6 Then
+            If e.ColumnIndex = clmUrl.Index Then
                 btnWeb_Click(Nothing, Nothing)
             Else
                 btnUpd_Click(Nothing, Nothing)
